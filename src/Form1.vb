@@ -80,11 +80,11 @@ Public Class Form1                          'Main Program Form Class
     '----------------------------------------------------------------------------------------------------------------------
     'System Constants
 
-    Private BolnicaPath As String = "c:\ProgramData\BolnicaNew"
-    Private EventLogFile As String = BolnicaPath + "\EventLog.txt"
-    Private SystemSetFile As String = BolnicaPath + "\SystemSet.txt"
-    Private ReceiversDir As String = BolnicaPath + "\Receivers"
-    Private ButtonCodesDir As String = BolnicaPath + "\ButtonCodes"
+    Private BolnicaPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "BolnicaNew")
+    Private EventLogFile As String = Path.Combine(BolnicaPath, "EventLog.txt")
+    Private SystemSetFile As String = Path.Combine(BolnicaPath, "SystemSet.txt")
+    Private ReceiversDir As String = Path.Combine(BolnicaPath, "Receivers")
+    Private ButtonCodesDir As String = Path.Combine(BolnicaPath, "ButtonCodes")
 
     Private TEL_READ As Boolean = False
     Private GSMTextBoxColor As Color
@@ -463,7 +463,7 @@ Public Class Form1                          'Main Program Form Class
                     For Each file In f
                         Dim myroom As UInt16 = 0
                         Dim MyDir = file.DirectoryName
-                        Dim myMyVal As MyVal = IndexE(MyDir.Substring(MyDir.LastIndexOf("\") + 1))
+                        Dim myMyVal As MyVal = IndexE(MyDir.Substring(MyDir.LastIndexOf(Path.DirectorySeparatorChar) + 1))
                         Try
                             My.Computer.FileSystem.WriteAllText(file.FullName.ToString, Zone.ToString, False)
                         Catch ex As Exception
@@ -486,7 +486,7 @@ Public Class Form1                          'Main Program Form Class
 
                             Dim DirFile As MyVal = IndexE(file.Name)
                             Dim c As Char = ButtonString(ButtonString.Length - 1) 'D-down, U-up
-                            Dim DirS As String = MyDir + "\"
+                            Dim DirS As String = MyDir + Path.DirectorySeparatorChar
                             '- Bed1 --------------------------------------------------------------------
                             If ((DirFile.val1 = 1)) Then
                                 If (c = "D") Then   'Added new name and color of button for occupied room
@@ -801,7 +801,7 @@ Public Class Form1                          'Main Program Form Class
 
     '=========================================================================================================================================
     Public Sub AddLog(ByVal Content As String, ByVal Code As UInt16, ByVal ESector As UInt16)
-        Dim myT As String = String.Format(Now, "dd,MM,yy,HH,mm")
+        Dim myT As String = Format(Now, "dd,MM,yy,HH,mm")
 
 
         Try
@@ -922,7 +922,7 @@ Public Class Form1                          'Main Program Form Class
                         Dim MyRc As DirectoryInfo = s
                         MyRc.Delete(True)
                         RcvGroup = MyAddRcv.MyGroup
-                        Directory.CreateDirectory(ReceiversDir + "\" + RcvRoom.ToString + "_" + RcvGroup.ToString)
+                        Directory.CreateDirectory(ReceiversDir + Path.DirectorySeparatorChar + RcvRoom.ToString + "_" + RcvGroup.ToString)
                     Catch ex As Exception
                         MessageBox.Show("Receivers Data Error!" + ex.ToString)
                     End Try
@@ -948,7 +948,7 @@ Public Class Form1                          'Main Program Form Class
     'Receiver add
     Private Sub AddReceiver(ByVal NRcv As UInt16) Handles MyCom.NewRcvAdded
         Try
-            Directory.CreateDirectory(ReceiversDir + "\" + NRcv.ToString + "_0")
+            Directory.CreateDirectory(ReceiversDir + Path.DirectorySeparatorChar + NRcv.ToString + "_0")
             Dim db As String = String.Format("LC1{0,2:X2}", NRcv)
             MyCom.PostWrite(0, NRcv, db)
         Catch ex As Exception
@@ -967,7 +967,7 @@ Public Class Form1                          'Main Program Form Class
             For Each s In sectorrcv
                 s.Delete(True)
             Next
-            Directory.CreateDirectory(ReceiversDir + "\" + "1_0")
+            Directory.CreateDirectory(ReceiversDir + Path.DirectorySeparatorChar + "1_0")
             MyCom.PostWrite(0, 0, "SS0")
         Catch ex As Exception
             MessageBox.Show("Data Problem" + ex.ToString)
@@ -996,7 +996,7 @@ Public Class Form1                          'Main Program Form Class
             Try
                 Dim NS As String
                 If (AR.GetSector < 10) Then NS = "0" + AR.GetSector.ToString Else NS = AR.GetSector.ToString
-                Directory.CreateDirectory(ButtonCodesDir + "\" + NS + "_" + AR.GetRoom.ToString)
+                Directory.CreateDirectory(ButtonCodesDir + Path.DirectorySeparatorChar + NS + "_" + AR.GetRoom.ToString)
                 Redrow()
             Catch ex As Exception
                 MessageBox.Show("DataBase problem " + ex.ToString)
@@ -1010,7 +1010,7 @@ Public Class Form1                          'Main Program Form Class
             myrooms = New List(Of String)(System.IO.Directory.EnumerateDirectories(ButtonCodesDir))
             Dim Room As String
             For Each Room In myrooms
-                Dim a = IndexE(Room.Substring(Room.LastIndexOf("\") + 1))
+                Dim a = IndexE(Room.Substring(Room.LastIndexOf(Path.DirectorySeparatorChar) + 1))
                 If (MyLang = 1) Then
                     RR.ComboBox1.Items.Add("Сектор " + a.val1.ToString + ",Стая " + a.val2.ToString)
                 Else
@@ -1025,7 +1025,7 @@ Public Class Form1                          'Main Program Form Class
                     Dim NS As String
                     If (DN.val1 < 10) Then NS = "0" + DN.val1.ToString Else NS = DN.val1.ToString
 
-                    Dim MD = New DirectoryInfo(ButtonCodesDir + "\" + NS + "_" + DN.val2.ToString)
+                    Dim MD = New DirectoryInfo(ButtonCodesDir + Path.DirectorySeparatorChar + NS + "_" + DN.val2.ToString)
                     If (MD.Exists = True) Then
                         MD.Delete(True)
                         Redrow()
@@ -1183,7 +1183,7 @@ Public Class Form1                          'Main Program Form Class
 
             If (SectorSender < 10) Then NS = "0" + SectorSender.ToString Else NS = SectorSender.ToString
             Try
-                Dim ButtDir = New DirectoryInfo(ButtonCodesDir + "\" + NS + "_" + RoomSender.ToString)
+                Dim ButtDir = New DirectoryInfo(ButtonCodesDir + Path.DirectorySeparatorChar + NS + "_" + RoomSender.ToString)
                 Dim f = ButtDir.EnumerateFiles(ButtonSender.ToString + "_*", SearchOption.TopDirectoryOnly)
 
                 If (MyForm3.ShowDialog = DialogResult.OK) Then
@@ -1199,7 +1199,7 @@ Public Class Form1                          'Main Program Form Class
                     ' add new code to exist room dir
 
                     If (Not ((MyForm3.ComboBox1.SelectedItem = "Remove") Or (MyForm3.ComboBox1.SelectedItem = "Изтрий")) And (NewButtonCode <> "")) Then
-                        File.WriteAllText(ButtonCodesDir + "\" + NS + "_" + RoomSender.ToString + "\" + ButtonSender.ToString + "_" + NewButtonCode, " ")
+                        File.WriteAllText(ButtonCodesDir + Path.DirectorySeparatorChar + NS + "_" + RoomSender.ToString + Path.DirectorySeparatorChar + ButtonSender.ToString + "_" + NewButtonCode, " ")
                         NewButtonCode = ""
                     End If
 
@@ -1378,7 +1378,7 @@ Public Class Form1                          'Main Program Form Class
                     End If
                     'Add name and data in the new form from the current room dir
                     With MyRN
-                        Dim myMyVal As MyVal = IndexE(MyRoomDir.Substring(MyRoomDir.LastIndexOf("\") + 1))
+                        Dim myMyVal As MyVal = IndexE(MyRoomDir.Substring(MyRoomDir.LastIndexOf(Path.DirectorySeparatorChar) + 1))
                         .Name = "Room" + myMyVal.val2.ToString
                         .Top = 28 + (.Height + lt) * PosT
                         .Left = ((i - PosT * MyRooms2Row) * (3 + MyRN.Width)) + (ListBox1.Width + 25) '3-Left Pos, 5-Separate,64Form Width

@@ -76,7 +76,7 @@ Public Class VievEventLog
         Dim Evc As UShort 'Event Status
 
         'Set path to EventLog to be read
-        Using MyReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(BolnicaPath + "\EventLog.txt")
+        Using MyReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(IO.Path.Combine(BolnicaPath, "EventLog.txt"))
             MyReader.SetDelimiters(vbTab) 'Text Column vbTab
 
             While Not MyReader.EndOfData
