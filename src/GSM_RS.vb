@@ -45,6 +45,7 @@ Public Class GSM_RS
                 Catch ex As TimeoutException
                     Continue Do
                 End Try
+                If line = "" And port.BytesToRead = 0 Then Threading.Thread.Sleep(50) 'A line that has gone away reads empty at once, and BytesToRead throws
                 If line = "NO SIM" Then
                     RaiseEvent NoSIM(True)
                 ElseIf line = "SIM OK" Then

@@ -88,6 +88,7 @@ Public Class RS_485
         Try
             Do
                 Dim line As String = port.ReadLine().Trim()
+                If line = "" And port.BytesToRead = 0 Then Threading.Thread.Sleep(50) 'A line that has gone away reads empty at once, and BytesToRead throws
                 If line.Split(","c)(0) = "!" & n Or (n = 0 And line.StartsWith("!")) Then Return line
             Loop
         Catch ex As TimeoutException

@@ -1,5 +1,7 @@
 Imports System.Reflection
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 'One program as its user runs it: Form1 (the My.Forms default instance) on a UI thread of its own,
 'a data folder of the test's own, and the devices' stand-in on pty pairs joined by socat.
 Public Class Harness
@@ -93,6 +95,16 @@ Public Class Harness
         WaitFor(Function() OnUi(Function() Form.Visible), "the main window")
     End Sub
 
+    'The room's control on the main window.
+    Public Function Room(ByVal sector As Integer, ByVal number As Integer) As Room_N
+        Dim found As Room_N = Nothing
+        WaitFor(Function()
+                    found = OnUi(Function() Form.Controls.OfType(Of Room_N)().FirstOrDefault(Function(r) Not r.IsDisposed AndAlso CType(r.Tag, Form1.RoomDesript).RSector = sector AndAlso CType(r.Tag, Form1.RoomDesript).RNomber = number))
+                    Return found IsNot Nothing
+                End Function, "room " & number)
+        Return found
+    End Function
+
     Public Sub SetField(ByVal name As String, ByVal value As Object)
         GetType(Form1).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Form, value)
     End Sub
@@ -154,6 +166,25 @@ Public Class Harness
                              d.AcceptButton.PerformClick()
                          End Sub)
         WaitFor(Function() OnUi(Function() Application.OpenForms.OfType(Of Login)().Count = 0), "the login to close")
+    End Sub
+
+    'Edit Receiver's Groups: every receiver to the group given (the program's first job on a new ward).
+    Public Sub Groups(ByVal group As Integer)
+        Dim done As New List(Of Integer)
+        Post(Sub() Form.EditReceiverToolStripMenuItem.PerformClick())
+        For Each r As String In Directory.GetDirectories(Path.Combine(Data, "Receivers"))
+            Dim d As AddRcvForm = Nothing
+            WaitFor(Function()
+                        d = OnUi(Function() Application.OpenForms.OfType(Of AddRcvForm)().FirstOrDefault(Function(f) f.Visible And Not done.Contains(f.RcvNomber)))
+                        Return d IsNot Nothing
+                    End Function, "the next receiver")
+            OnUi(Sub()
+                     done.Add(d.RcvNomber)
+                     d.MyGroup = group
+                     d.Button1.PerformClick()
+                 End Sub)
+            DevicesSay("receiver " & done.Last() & ": group " & group)
+        Next
     End Sub
 
     'An operator line typed on the devices' console.

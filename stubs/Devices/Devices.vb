@@ -86,8 +86,12 @@ Module Devices
 
     Sub Send(s As FileStream, text As String)
         Dim b = Encoding.ASCII.GetBytes(text & vbCr)
-        s.Write(b, 0, b.Length)
-        s.Flush()
+        Try
+            s.Write(b, 0, b.Length)
+            s.Flush()
+        Catch ex As IOException
+            ' The line has gone away; its reader says so.
+        End Try
     End Sub
 
     Function Find(addr As String) As Receiver

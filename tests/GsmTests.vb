@@ -1,0 +1,75 @@
+Public Class GsmTests
+    Private Shared Sub OpenGsmSettings(ByVal h As Harness)
+        Harness.Post(Sub() h.Form.GSMSettingsToolStripMenuItem.PerformClick())
+    End Sub
+
+    'Job 9 and 7: a sector's number and flags are written to the dialer, read back on the next start,
+    'and a call from that sector rings and texts it.
+    <Fact>
+    Public Sub SavedEntryIsWrittenReadBackAndCalledOnAnAlarm()
+        Using h As New Harness()
+            Directory.CreateDirectory(Path.Combine(h.Data, "ButtonCodes", "01_5"))
+            File.WriteAllText(Path.Combine(h.Data, "ButtonCodes", "01_5", "1_5A31D"), " ")
+            h.Start()
+            h.Login()
+            Harness.WaitFor(Function() CBool(h.GetField("TEL_READ")), "the dialer's entries")
+            OpenGsmSettings(h)
+            Harness.Dialog(Of GSMSettings)(Sub(d)
+                                               d.SectorTextBox.Text = "1"
+                                               Assert.Equal("", d.TelBox.Text)
+                                               d.TelBox.Text = "0888123456"
+                                               d.DialBox.Checked = True
+                                               d.AlarmSMSBox.Checked = True
+                                               d.SaveButton.PerformClick()
+                                           End Sub)
+            h.DevicesSay("entry 1: 0888123456 1100")
+
+            h.Groups(1)
+            h.OperatorLine("press 1 5A31D 0")
+            h.DevicesSay("ring 0888123456")
+            h.DevicesSay("SMS 0888123456: alarm sector 1: 5,")
+
+            Harness.OnUi(Sub() h.Form.MyForm5.Dispose())
+            h.Form.MyCom.PortClose()
+            h.Form.GSMcom.PortClose()
+            h.Start()
+            h.Login()
+            Harness.WaitFor(Function() CBool(h.GetField("TEL_READ")), "the dialer's entries")
+            OpenGsmSettings(h)
+            Harness.Dialog(Of GSMSettings)(Sub(d)
+                                               d.SectorTextBox.Text = "1"
+                                               Assert.Equal("0888123456", d.TelBox.Text)
+                                               Assert.True(d.DialBox.Checked And d.AlarmSMSBox.Checked And Not d.SysSMSBox.Checked)
+                                           End Sub)
+        End Using
+    End Sub
+
+    'Job 9: GSM Settings waits for the entries.
+    <Fact>
+    Public Sub GsmSettingsWaitsUntilTheEntriesAreRead()
+        Using h As New Harness()
+            h.Start()
+            h.Login()
+            Harness.WaitFor(Function() CBool(h.GetField("TEL_READ")), "the dialer's entries")
+            h.SetField("TEL_READ", False)
+            OpenGsmSettings(h)
+            Assert.Equal("Wait to read tel numbers from GSM dialer", Harness.MessageText())
+        End Using
+    End Sub
+
+    'Job 9: the GSM box shows the SIM's state and a line that has gone away.
+    <Fact>
+    Public Sub GsmBoxShowsSimAndLineProblems()
+        Using h As New Harness()
+            h.Start()
+            Dim box As Func(Of String) = Function() Harness.OnUi(Function() h.Form.GSMToolStripTextBox.Text)
+            Assert.Equal("GSM OK!", box())
+            h.OperatorLine("sim out")
+            Harness.WaitFor(Function() box() = "GSM SIM PROBLEM!", "the SIM problem")
+            h.OperatorLine("sim in")
+            Harness.WaitFor(Function() box() = "GSM OK!", "GSM OK")
+            h.CloseLine("gsm")
+            Harness.WaitFor(Function() box() = "GSM COM PROBLEM!", "the COM problem")
+        End Using
+    End Sub
+End Class

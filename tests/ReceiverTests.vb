@@ -1,0 +1,63 @@
+Public Class ReceiverTests
+    Private Shared Function Receivers(ByVal h As Harness) As String()
+        Return Directory.GetDirectories(Path.Combine(h.Data, "Receivers")).Select(Function(d) Path.GetFileName(d)).OrderBy(Function(d) d).ToArray()
+    End Function
+
+    'Job 8: Edit Receiver's Groups, then Reset Receiver's Addresses.
+    <Fact>
+    Public Sub EditGroupsThenResetAddresses()
+        Using h As New Harness()
+            h.Start()
+            h.Login()
+            h.Groups(3)
+            Assert.Equal({"1_3", "2_3"}, Receivers(h))
+            Harness.OnUi(Sub() h.Form.ResetReceiversToolStripMenuItem.PerformClick())
+            Assert.Equal({"1_0"}, Receivers(h))
+            h.DevicesSay("receiver 2: reset, group 0")
+        End Using
+    End Sub
+
+    'Job 8: a new receiver is taken in only while logged in.
+    <Fact>
+    Public Sub NewReceiverJoinsWhileLoggedIn()
+        Using h As New Harness()
+            h.Start()
+            h.OperatorLine("add")
+            h.DevicesSay("receiver 3 joined the bus")
+            Threading.Thread.Sleep(2000)
+            Assert.Equal({"1_1", "2_1"}, Receivers(h))
+            h.Login()
+            Harness.WaitFor(Function() Receivers(h).Contains("3_0"), "the new receiver's folder")
+            h.DevicesSay("receiver 3 (group 0): display ""03""")
+            Assert.Equal(3, h.Form.MyCom.NomberReceivers)
+        End Using
+    End Sub
+
+    'Job 8 and 9: a receiver that stops answering is reported once to the dialer's system SMS numbers.
+    <Fact>
+    Public Sub MissedReceiverThenConnectedAgain()
+        Using h As New Harness()
+            h.Start()
+            h.Form.GSMcom.PostWrite("TLW0=0888000000:0010")
+            h.DevicesSay("entry 0: 0888000000 0010")
+            Dim status As Func(Of String) = Function() Harness.OnUi(Function() h.Form.ToolStripTextBox1.Text)
+            h.OperatorLine("stop 2")
+            Harness.WaitFor(Function() status() = "Receiver 2 missed!", "the missed receiver")
+            h.DevicesSay("SMS 0888000000: Receiver 2 missed!")
+            h.OperatorLine("start 2")
+            Harness.WaitFor(Function() status() = "Connected", "Connected")
+        End Using
+    End Sub
+
+    'Job 8: the RS-485 line going away is logged and reported, and System Settings opens.
+    <Fact>
+    Public Sub FailedPortOpensSystemSettings()
+        Using h As New Harness()
+            h.Start()
+            h.CloseLine("rs485")
+            Assert.Equal("COM Port problem", Harness.MessageText())
+            Assert.Contains("Port Problem!", h.Log())
+            Harness.Dialog(Of SysSettings)(Sub(d) Assert.Equal(h.Port("rs485"), d.ComName))
+        End Using
+    End Sub
+End Class
