@@ -40,12 +40,16 @@ Public Class GSM_RS
         Try
             Do While port Is MySerialPort
                 If Lines.TryDequeue(line) Then port.Write(line + vbCr)
+                'It waits in Sleep, not in a read: Mono cannot end the program while a thread waits in a serial read.
+                If port.BytesToRead = 0 Then    'Throws where the line has gone away
+                    Threading.Thread.Sleep(50)
+                    Continue Do
+                End If
                 Try
                     line = port.ReadLine().Trim()
                 Catch ex As TimeoutException
                     Continue Do
                 End Try
-                If line = "" And port.BytesToRead = 0 Then Threading.Thread.Sleep(50) 'A line that has gone away reads empty at once, and BytesToRead throws
                 If line = "NO SIM" Then
                     RaiseEvent NoSIM(True)
                 ElseIf line = "SIM OK" Then

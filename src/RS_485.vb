@@ -84,16 +84,21 @@ Public Class RS_485
     End Sub
 
     'The answer of receiver n (any receiver's message for n = 0), or Nothing when none comes in time.
+    'It waits in Sleep, not in a read: Mono cannot end the program while a thread waits in a serial read.
     Private Function ReadAnswer(ByVal port As IO.Ports.SerialPort, ByVal n As UInt16) As String
+        Dim until As Date = Now.AddMilliseconds(port.ReadTimeout)
         Try
-            Do
-                Dim line As String = port.ReadLine().Trim()
-                If line = "" And port.BytesToRead = 0 Then Threading.Thread.Sleep(50) 'A line that has gone away reads empty at once, and BytesToRead throws
-                If line.Split(","c)(0) = "!" & n Or (n = 0 And line.StartsWith("!")) Then Return line
+            Do While Now < until
+                If port.BytesToRead = 0 Then    'Throws where the line has gone away
+                    Threading.Thread.Sleep(5)
+                Else
+                    Dim line As String = port.ReadLine().Trim()
+                    If line.Split(","c)(0) = "!" & n Or (n = 0 And line.StartsWith("!")) Then Return line
+                End If
             Loop
         Catch ex As TimeoutException
-            Return Nothing
         End Try
+        Return Nothing
     End Function
 
     Private Sub Answer(ByVal line As String)
