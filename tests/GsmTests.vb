@@ -3,6 +3,18 @@ Public Class GsmTests
         Harness.Post(Sub() h.Form.GSMSettingsToolStripMenuItem.PerformClick())
     End Sub
 
+    'Starts the program, logs in and, once the dialer's entries are read, opens GSM Settings for sector 1.
+    Private Shared Sub StartAndOpenSector1(ByVal h As Harness, ByVal answer As Action(Of GSMSettings))
+        h.Start()
+        h.Login()
+        Harness.WaitFor(Function() CBool(h.GetField("TEL_READ")), "the dialer's entries")
+        OpenGsmSettings(h)
+        Harness.Dialog(Of GSMSettings)(Sub(d)
+                                           d.SectorTextBox.Text = "1"
+                                           answer(d)
+                                       End Sub)
+    End Sub
+
     'Job 9 and 7: a sector's number and flags are written to the dialer, read back on the next start,
     'and a call from that sector rings and texts it.
     <Fact>
@@ -10,18 +22,13 @@ Public Class GsmTests
         Using h As New Harness()
             Directory.CreateDirectory(Path.Combine(h.Data, "ButtonCodes", "01_5"))
             File.WriteAllText(Path.Combine(h.Data, "ButtonCodes", "01_5", "1_5A31D"), " ")
-            h.Start()
-            h.Login()
-            Harness.WaitFor(Function() CBool(h.GetField("TEL_READ")), "the dialer's entries")
-            OpenGsmSettings(h)
-            Harness.Dialog(Of GSMSettings)(Sub(d)
-                                               d.SectorTextBox.Text = "1"
-                                               Assert.Equal("", d.TelBox.Text)
-                                               d.TelBox.Text = "0888123456"
-                                               d.DialBox.Checked = True
-                                               d.AlarmSMSBox.Checked = True
-                                               d.SaveButton.PerformClick()
-                                           End Sub)
+            StartAndOpenSector1(h, Sub(d)
+                                       Assert.Equal("", d.TelBox.Text)
+                                       d.TelBox.Text = "0888123456"
+                                       d.DialBox.Checked = True
+                                       d.AlarmSMSBox.Checked = True
+                                       d.SaveButton.PerformClick()
+                                   End Sub)
             h.DevicesSay("entry 1: 0888123456 1100")
 
             h.Groups(1)
@@ -32,15 +39,10 @@ Public Class GsmTests
             Harness.OnUi(Sub() h.Form.MyForm5.Dispose())
             h.Form.MyCom.PortClose()
             h.Form.GSMcom.PortClose()
-            h.Start()
-            h.Login()
-            Harness.WaitFor(Function() CBool(h.GetField("TEL_READ")), "the dialer's entries")
-            OpenGsmSettings(h)
-            Harness.Dialog(Of GSMSettings)(Sub(d)
-                                               d.SectorTextBox.Text = "1"
-                                               Assert.Equal("0888123456", d.TelBox.Text)
-                                               Assert.True(d.DialBox.Checked And d.AlarmSMSBox.Checked And Not d.SysSMSBox.Checked)
-                                           End Sub)
+            StartAndOpenSector1(h, Sub(d)
+                                       Assert.Equal("0888123456", d.TelBox.Text)
+                                       Assert.True(d.DialBox.Checked And d.AlarmSMSBox.Checked And Not d.SysSMSBox.Checked)
+                                   End Sub)
         End Using
     End Sub
 

@@ -1,6 +1,7 @@
 Public Class StartTests
     'Job 1 and 3: a first start creates the settings file and opens System Settings; what is entered is
-    'saved, the ports open, the dialer's ten entries are read and "System Started" is logged.
+    'saved, the ports open, the dialer's ten entries are read and "System Started" is logged; the next
+    'start takes the saved settings.
     <Fact>
     Public Sub FirstStartAsksForTheSettingsAndSavesThem()
         Using h As New Harness(configured:=False)
@@ -19,6 +20,13 @@ Public Class StartTests
             Assert.Contains("WalkTime=7, PassWord=4321, ComName=" & h.Port("rs485") & ", Lang=0, GSMName=" & h.Port("gsm") & ",", settings)
             Assert.Contains("Системата Включена", h.Log())
             Assert.True(h.Form.MyCom.MySerialPort.IsOpen)
+
+            h.Form.MyCom.PortClose()
+            h.Form.GSMcom.PortClose()
+            h.Start()
+            Assert.Equal(CUShort(7), h.GetField("MyWT"))
+            h.Login("4321")
+            Assert.True(Harness.OnUi(Function() h.Form.SystemSetingsToolStripMenuItem.Enabled))
         End Using
     End Sub
 End Class
