@@ -3,6 +3,7 @@
 # (stubs/Devices, on pty pairs joined by socat), the printer (stubs/printer.sh) and, where there
 # is no display, Xvfb. This terminal becomes the devices' console: type the operator lines there.
 # In System Settings, take /tmp/nursecall/rs485 as the RS-485 port and /tmp/nursecall/gsm as the GSM port.
+# What the program itself prints (Mono, sound) goes to /tmp/nursecall/program.log.
 set -e
 cd "$(dirname "$0")/.."
 D=/tmp/nursecall
@@ -16,5 +17,5 @@ fi
 trap 'kill $(jobs -p) 2>/dev/null' EXIT
 socat pty,link=$D/rs485,raw,echo=0 pty,link=$D/rs485-dev,raw,echo=0 & socat pty,link=$D/gsm,raw,echo=0 pty,link=$D/gsm-dev,raw,echo=0 &
 sleep 1
-LD_PRELOAD=$PWD/stubs/Devices/bin/Debug/net48/ptyshim.so mono src/bin/Debug/net48/WindowsApplication1.exe &
+LD_PRELOAD=$PWD/stubs/Devices/bin/Debug/net48/ptyshim.so mono src/bin/Debug/net48/WindowsApplication1.exe >$D/program.log 2>&1 &
 mono stubs/Devices/bin/Debug/net48/Devices.exe $D/rs485-dev $D/gsm-dev "${RECEIVERS:-2}"

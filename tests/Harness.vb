@@ -21,8 +21,9 @@ Public Class Harness
         Dim failure As Exception = Nothing
         Dim t As New Threading.Thread(Sub()
                                           Try
-                                              Ui = New Control()
-                                              Dim handle As IntPtr = Ui.Handle
+                                              Dim control As New Control()
+                                              Dim handle As IntPtr = control.Handle
+                                              Ui = control
                                           Catch ex As Exception
                                               failure = ex
                                           End Try
@@ -121,10 +122,10 @@ Public Class Harness
         Return DirectCast(Ui.Invoke(f), T)
     End Function
 
-    'For what opens a modal dialog: the test goes on while the dialog waits.
-    Public Shared Sub Post(ByVal a As Action)
-        Ui.BeginInvoke(a)
-    End Sub
+    'For what opens a modal dialog: the test goes on while the dialog waits; IsCompleted once all is done.
+    Public Shared Function Post(ByVal a As Action) As IAsyncResult
+        Return Ui.BeginInvoke(a)
+    End Function
 
     Public Shared Sub WaitFor(ByVal condition As Func(Of Boolean), ByVal what As String, Optional ByVal seconds As Integer = 15)
         Dim until As Date = Now.AddSeconds(seconds)
@@ -160,12 +161,12 @@ Public Class Harness
     End Function
 
     Public Sub Login(Optional ByVal password As String = "1234")
-        Post(Sub() Form.LoginToolStripMenuItem.PerformClick())
+        Dim clicked As IAsyncResult = Post(Sub() Form.LoginToolStripMenuItem.PerformClick())
         Dialog(Of Login)(Sub(d)
                              d.Controls.OfType(Of TextBox)().First().Text = password
                              d.AcceptButton.PerformClick()
                          End Sub)
-        WaitFor(Function() OnUi(Function() Application.OpenForms.OfType(Of Login)().Count = 0), "the login to close")
+        WaitFor(Function() clicked.IsCompleted, "the login")
     End Sub
 
     'Edit Receiver's Groups: every receiver to the group given (the program's first job on a new ward).

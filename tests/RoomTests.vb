@@ -45,27 +45,28 @@ Public Class RoomTests
             Assert.Contains("already exist", Harness.MessageText())
             Assert.Single(Directory.GetDirectories(Path.Combine(h.Data, "ButtonCodes")))
 
-            Harness.Post(Sub() h.Form.RemoveRoomToolStripMenuItem.PerformClick())
+            Dim clicked As IAsyncResult = Harness.Post(Sub() h.Form.RemoveRoomToolStripMenuItem.PerformClick())
             Harness.Dialog(Of RemoveRoom)(Sub(d)
                                               Assert.Equal("Sector 2,Room 14", d.ComboBox1.Items(0))
                                               d.ComboBox1.SelectedIndex = 0
                                               d.Button1.PerformClick()
                                           End Sub)
-            Harness.WaitFor(Function() Not Directory.Exists(folder), "the room's folder to go")
+            Harness.WaitFor(Function() clicked.IsCompleted, "Remove Room")
+            Assert.False(Directory.Exists(folder))
             Assert.Empty(Harness.OnUi(Function() h.Form.Controls.OfType(Of Room_N)().ToList()))
         End Using
     End Sub
 
     'Clicks a room's button and answers the dialog: the action chosen and, unless Remove, the code of a button pressed on receiver 1.
     Private Shared Sub Learn(ByVal h As Harness, ByVal button As Integer, ByVal action As String, ByVal code As String)
-        Harness.Post(Sub() CType(h.Room(1, 5).Controls("Button" & button), Button).PerformClick())
+        Dim clicked As IAsyncResult = Harness.Post(Sub() CType(h.Room(1, 5).Controls("Button" & button), Button).PerformClick())
         Dim d As LearnButton = Harness.Dialog(Of LearnButton)(Sub(f) f.ComboBox1.SelectedItem = action)
         If code IsNot Nothing Then
             h.OperatorLine("press 1 " & code & " 0")
             Harness.WaitFor(Function() Harness.OnUi(Function() d.TextBox1.Text = code And d.Button1.Enabled), "the code in the dialog")
         End If
         Harness.OnUi(Sub() d.Button1.PerformClick())
-        Harness.WaitFor(Function() Harness.OnUi(Function() Not d.Visible), "the dialog to close")
+        Harness.WaitFor(Function() clicked.IsCompleted, "the button to be written")
     End Sub
 
     'Job 6
