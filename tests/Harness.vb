@@ -68,7 +68,7 @@ Public Class Harness
     End Function
 
     'A pty pair: the program opens Port(name), the stand-in Port(name)-dev.
-    Public Sub OpenLine(ByVal name As String)
+    Private Sub OpenLine(ByVal name As String)
         Dim info As New ProcessStartInfo("socat", String.Format("pty,link={0},raw,echo=0 pty,link={0}-dev,raw,echo=0", Port(name)))
         info.UseShellExecute = False
         Lines(name) = Process.Start(info)
