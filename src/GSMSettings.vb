@@ -116,8 +116,9 @@ Public Class GSMSettings
         ' Clearing the box fires this handler again with empty text, which does nothing.
         If SectorTextBox.Text <> "" Then
             ' 0xFFFF marks "no valid sector". If the parse below throws (not a number, or a value
-            ' that does not fit), it stays set and GetTel is not raised.
+            ' that does not fit), it stays set and GetTel is not raised. Save waits for a valid sector.
             MySector = &HFFFF
+            SaveButton.Enabled = False
             Try
                 MySector = CShort(SectorTextBox.Text)
                 If MySector = 0 Then

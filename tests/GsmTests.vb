@@ -46,6 +46,22 @@ Public Class GsmTests
         End Using
     End Sub
 
+    'Job 9: a sector past 9, or one that is no number, is refused and leaves Save disabled.
+    <Fact>
+    Public Sub SectorOutsideZeroToNineCannotBeSaved()
+        Using h As New Harness()
+            StartAndOpenSector1(h, Sub(g) Assert.True(g.SaveButton.Enabled))
+            Dim d As GSMSettings = h.Form.MyForm5
+            For Each typed As String In {"10", "1a"}
+                Dim typedIn As IAsyncResult = Harness.Post(Sub() d.SectorTextBox.Text = typed)
+                Assert.Equal("Chose Sector from 1 to 9 or Sector 0 for the instaler", Harness.MessageText())
+                Harness.WaitFor(Function() typedIn.IsCompleted, "the sector typed")
+                Assert.False(Harness.OnUi(Function() d.SaveButton.Enabled), typed)
+                Harness.OnUi(Sub() d.SectorTextBox.Text = "1")
+            Next
+        End Using
+    End Sub
+
     'Job 9: GSM Settings waits for the entries.
     <Fact>
     Public Sub GsmSettingsWaitsUntilTheEntriesAreRead()
