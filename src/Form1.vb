@@ -399,7 +399,7 @@ Public Class Form1                          'Main Program Form Class
                         TimeCouner(i) = 0
                         MyLCD(i) = ""
                         MyCom.PostWrite(i, 0, "PY00")
-                        My.Computer.Audio.Stop()
+                        If TimeCouner.All(Function(c) c = 0) Then My.Computer.Audio.Stop()
                     End If
                 End If
             Next
@@ -472,8 +472,8 @@ Public Class Form1                          'Main Program Form Class
                         Do
                             ButtonRoom = B_R(myroom)
                             myroom += 1
-                        Loop Until (ButtonRoom.Room = myMyVal.val2 And ButtonRoom.Sector = myMyVal.val1 Or myroom > B_R.Count)
-                        If (myroom < B_R.Count + 1) Then    'Room found
+                        Loop Until (ButtonRoom.Room = myMyVal.val2 And ButtonRoom.Sector = myMyVal.val1 Or myroom >= B_R.Count)
+                        If (ButtonRoom.Room = myMyVal.val2 And ButtonRoom.Sector = myMyVal.val1) Then    'Room found
                             Dim D As UInt16 = myMyVal.val1
                             Dim nd As String = Nothing
                             If (myMyVal.val2 < 10) Then
@@ -935,7 +935,7 @@ Public Class Form1                          'Main Program Form Class
                 MyCom.PostWrite(0, RcvRoom, "PY00")
                 RcvX = String.Format("WRFE{0,2:X2}", RcvGroup)
                 MyCom.PostWrite(0, RcvRoom, RcvX)
-                MyCom.PostWrite(RcvGroup, RcvRoom, "LC1FFF," + Chr(SecPointPosition(RcvGroup - 1) + 48))
+                If (RcvGroup > 0) Then MyCom.PostWrite(RcvGroup, RcvRoom, "LC1FFF," + Chr(SecPointPosition(RcvGroup - 1) + 48))
                 '-------------------------------------------------------------------------------
             Next
 

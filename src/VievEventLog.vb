@@ -222,8 +222,10 @@ Public Class VievEventLog
                     boundaries = New RectangleF(lft, top, pWidth, pHeight)
                     LinesFilled += 1
                 Else
+                    PrntFont.Dispose()
                     Exit For
                 End If
+                PrntFont.Dispose()
             Next
             t += LinesFilled
             ' Each report line ends with vbCrLf, so Split leaves an empty last element, and

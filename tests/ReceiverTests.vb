@@ -17,6 +17,25 @@ Public Class ReceiverTests
         End Using
     End Sub
 
+    'Job 8: a receiver whose dialog is closed stays in group 0, and the next one is still set.
+    <Fact>
+    Public Sub ReceiverLeftInGroupZeroDoesNotStopTheNext()
+        Using h As New Harness()
+            For r As Integer = 1 To 2
+                Directory.Move(Path.Combine(h.Data, "Receivers", r & "_1"), Path.Combine(h.Data, "Receivers", r & "_0"))
+            Next
+            h.Start()
+            h.Login()
+            Harness.Post(Sub() h.Form.EditReceiverToolStripMenuItem.PerformClick())
+            Dim closed As Integer = Harness.Dialog(Of AddRcvForm)(Sub(d) d.Close()).RcvNomber
+            Dim other As Integer = 3 - closed
+            Harness.WaitFor(Function() Harness.OnUi(Function() Application.OpenForms.OfType(Of AddRcvForm)().Any(Function(f) f.Visible And f.RcvNomber = other)), "the next receiver")
+            Harness.OnUi(Sub() Application.OpenForms.OfType(Of AddRcvForm)().First().Button1.PerformClick())
+            h.DevicesSay("receiver " & other & ": group 1")
+            Assert.Equal({closed & "_0", other & "_1"}.OrderBy(Function(d) d), Receivers(h))
+        End Using
+    End Sub
+
     'Job 8: a new receiver is taken in only while logged in.
     <Fact>
     Public Sub NewReceiverJoinsWhileLoggedIn()
