@@ -67,12 +67,17 @@ Public Class Harness
         Return Path.Combine(Dir, name)
     End Function
 
-    'A pty pair: the program opens Port(name), the stand-in Port(name)-dev.
-    Private Sub OpenLine(ByVal name As String)
-        Dim info As New ProcessStartInfo("socat", String.Format("pty,link={0},raw,echo=0 pty,link={0}-dev,raw,echo=0", Port(name)))
+    'A pty pair joined by socat: the program opens link, the far end link-dev.
+    Public Shared Function PtyPair(ByVal link As String) As Process
+        Dim info As New ProcessStartInfo("socat", String.Format("pty,link={0},raw,echo=0 pty,link={0}-dev,raw,echo=0", link))
         info.UseShellExecute = False
-        Lines(name) = Process.Start(info)
-        WaitFor(Function() File.Exists(Port(name)) And File.Exists(Port(name) & "-dev"), "the line " & name)
+        Dim pair As Process = Process.Start(info)
+        WaitFor(Function() File.Exists(link) And File.Exists(link & "-dev"), "the line " & link)
+        Return pair
+    End Function
+
+    Private Sub OpenLine(ByVal name As String)
+        Lines(name) = PtyPair(Port(name))
     End Sub
 
     'The line goes away, as when the cable is pulled.

@@ -9,10 +9,7 @@ Public Class LineTests
     Private FarEnd As FileStream
 
     Public Sub New()
-        Dim info As New ProcessStartInfo("socat", String.Format("pty,link={0},raw,echo=0 pty,link={0}-dev,raw,echo=0", Port))
-        info.UseShellExecute = False
-        Pair = Process.Start(info)
-        Harness.WaitFor(Function() File.Exists(Port) And File.Exists(Port & "-dev"), "the line")
+        Pair = Harness.PtyPair(Port)
         FarEnd = New FileStream(Port & "-dev", FileMode.Open, FileAccess.ReadWrite, FileShare.ReadWrite, 1)
     End Sub
 

@@ -30,7 +30,7 @@ Public Class ReceiverTests
             Dim closed As Integer = Harness.Dialog(Of AddRcvForm)(Sub(d) d.Close()).RcvNomber
             Dim other As Integer = 3 - closed
             Harness.WaitFor(Function() Harness.OnUi(Function() Application.OpenForms.OfType(Of AddRcvForm)().Any(Function(f) f.Visible And f.RcvNomber = other)), "the next receiver")
-            Harness.OnUi(Sub() Application.OpenForms.OfType(Of AddRcvForm)().First().Button1.PerformClick())
+            Harness.Dialog(Of AddRcvForm)(Sub(d) d.Button1.PerformClick())
             h.DevicesSay("receiver " & other & ": group 1")
             Assert.Equal({closed & "_0", other & "_1"}.OrderBy(Function(d) d), Receivers(h))
         End Using
