@@ -36,7 +36,7 @@ Public Class Form1                          'Main Program Form Class
     Private LearnResetButton As Boolean = False
     '----------------------------------------------------------------------------------------------------------------------
     'Data for Receivers and buttons handling
-    Private MyForm3 As New LearnButton  ' Data form
+    Private MyLearnButton As New LearnButton  ' Data form
     Private MyForm As Form
     Private MyAddRcv As New AddRcvForm   ' New Receiver data form
 
@@ -44,7 +44,7 @@ Public Class Form1                          'Main Program Form Class
     Private MyComName As String = Nothing
     Public WithEvents GSMcom As New GSM_RS         ' Here we are creating instance to open GSM serial port later
     Private GSMComName As String = ""
-    Public WithEvents MyForm5 As New GSMSettings
+    Public WithEvents MyGSMSettings As New GSMSettings
     Private PortsAvailable() As String      'Available COM ports on PC
     Private ButtMsg As String
     Private MemButtMsg As String
@@ -411,7 +411,7 @@ Public Class Form1                          'Main Program Form Class
 
     '=========================================================================================================================================
     'Receivers and button handling part
-    Private Sub NewMsgReceived(ByVal sender As String, ByVal part As UInt16) Handles MyCom.NewDataReceived
+    Private Sub NewMsgReceived(ByVal port As String, ByVal receiver As UInt16) Handles MyCom.NewDataReceived
         'New Message received 
         ButtMsg = MyCom.Part.Code 'Read new button data
         If (ButtMsg <> MemButtMsg) Then
@@ -763,7 +763,7 @@ Public Class Form1                          'Main Program Form Class
                                 If ((LearnResetButton) And (Learn = True)) Then 'Add button to the room for learning new buttons
                                     LearnResetButton = False
                                     NewButtonCode = ButtonString
-                                    MyForm3.OutString = NewButtonCode
+                                    MyLearnButton.OutString = NewButtonCode
                                 End If
 
                             End If
@@ -789,7 +789,7 @@ Public Class Form1                          'Main Program Form Class
 
                     If (Learn = True) Then 'Add button to the room for learning new buttons
                         NewButtonCode = ButtonString
-                        MyForm3.OutString = NewButtonCode
+                        MyLearnButton.OutString = NewButtonCode
                     End If
                 End If
             End If
@@ -844,17 +844,17 @@ Public Class Form1                          'Main Program Form Class
     End Sub
     '=========================================================================================================================================
     Private Sub LoginToolStripMenuItem_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LoginToolStripMenuItem.Click
-        Dim MyForm As New Login
+        Dim MyLogin As New Login
 
-        MyForm.SetPassword = MyPassword
+        MyLogin.SetPassword = MyPassword
         If MyLang = 1 Then
-            MyForm.Text = "Вход"
-            MyForm.Label1.Text = "Въведете парола:"
+            MyLogin.Text = "Вход"
+            MyLogin.Label1.Text = "Въведете парола:"
         Else
-            MyForm.Text = "Login"
-            MyForm.Label1.Text = "Enter Password:"
+            MyLogin.Text = "Login"
+            MyLogin.Label1.Text = "Enter Password:"
         End If
-        If (MyForm.ShowDialog() = Windows.Forms.DialogResult.OK) Then
+        If (MyLogin.ShowDialog() = Windows.Forms.DialogResult.OK) Then
             VievToolStripMenuItem.Enabled = True        'Add Edit menu
             EditButtonToolStripMenuItem.Enabled = True
             SystemSetingsToolStripMenuItem.Enabled = True
@@ -1073,20 +1073,20 @@ Public Class Form1                          'Main Program Form Class
     End Sub
 
     Private Sub GSMSettingsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles GSMSettingsToolStripMenuItem.Click
-        MyForm5.Lang = MyLang
+        MyGSMSettings.Lang = MyLang
         If (TEL_READ = True) Then
-            If (MyForm5.ShowDialog() = DialogResult.OK) Then
-                Dim i As UInt16 = MyForm5.Sector
+            If (MyGSMSettings.ShowDialog() = DialogResult.OK) Then
+                Dim i As UInt16 = MyGSMSettings.Sector
                 Dim SndTel As Boolean
-                If ((Tel(i).TelNumber <> MyForm5.TelString) Or (Tel(i).Dial_E <> MyForm5.DialE) Or (Tel(i).SMS_E <> MyForm5.SMS_E) Or (Tel(i).SysSMS_E <> MyForm5.SysSMS_E) Or (Tel(i).Rele_E <> MyForm5.Rele_E)) Then
-                    Tel(i).TelNumber = MyForm5.TelString
-                    Tel(i).Dial_E = MyForm5.DialE
-                    Tel(i).SMS_E = MyForm5.SMS_E
-                    Tel(i).SysSMS_E = MyForm5.SysSMS_E
-                    Tel(i).Rele_E = MyForm5.Rele_E
+                If ((Tel(i).TelNumber <> MyGSMSettings.TelString) Or (Tel(i).Dial_E <> MyGSMSettings.DialE) Or (Tel(i).SMS_E <> MyGSMSettings.SMS_E) Or (Tel(i).SysSMS_E <> MyGSMSettings.SysSMS_E) Or (Tel(i).Rele_E <> MyGSMSettings.Rele_E)) Then
+                    Tel(i).TelNumber = MyGSMSettings.TelString
+                    Tel(i).Dial_E = MyGSMSettings.DialE
+                    Tel(i).SMS_E = MyGSMSettings.SMS_E
+                    Tel(i).SysSMS_E = MyGSMSettings.SysSMS_E
+                    Tel(i).Rele_E = MyGSMSettings.Rele_E
                     Dim X As String = String.Format("TLW{0}=" + Tel(i).TelNumber + ":{1}{2}{3}{4}", i, -Val(Tel(i).Dial_E), -Val(Tel(i).SMS_E), -Val(Tel(i).SysSMS_E), -Val(Tel(i).Rele_E))
                     If (GSMcom.MySerialPort.IsOpen = True) Then GSMcom.PostWrite(X)
-                    SndTel = MyForm5.DialE
+                    SndTel = MyGSMSettings.DialE
                 End If
             End If
         Else
@@ -1097,8 +1097,8 @@ Public Class Form1                          'Main Program Form Class
             End If
         End If
     End Sub
-    Private Sub GetTel(ByVal Sector As UInt16) Handles MyForm5.GetTel
-        With MyForm5
+    Private Sub GetTel(ByVal Sector As UInt16) Handles MyGSMSettings.GetTel
+        With MyGSMSettings
             If (Tel(Sector).Dial_E = True) Then .DialE = True Else .DialE = False
             If (Tel(Sector).SMS_E = True) Then .SMS_E = True Else .SMS_E = False
             If (Tel(Sector).SysSMS_E = True) Then .SysSMS_E = True Else .SysSMS_E = False
@@ -1143,50 +1143,50 @@ Public Class Form1                          'Main Program Form Class
         Dim NS As String
 
         If (EditButtonToolStripMenuItem.Enabled = True) Then
-            MyForm3 = New LearnButton()  ' Data form
+            MyLearnButton = New LearnButton()  ' Data form
             Learn = True
-            MyForm3.Tag = "Button"
-            MyForm3.Label2.Text = ""           'Clear previous string
+            MyLearnButton.Tag = "Button"
+            MyLearnButton.Label2.Text = ""           'Clear previous string
             If (MyLang = 1) Then
-                MyForm3.Text = "Сектор: " + SectorSender.ToString + ",Стая: " + RoomSender.ToString
-                MyForm3.Label1.Text = "Бутон " + ButtonSender.ToString
+                MyLearnButton.Text = "Сектор: " + SectorSender.ToString + ",Стая: " + RoomSender.ToString
+                MyLearnButton.Label1.Text = "Бутон " + ButtonSender.ToString
             Else
-                MyForm3.Text = "Sector: " + SectorSender.ToString + ",Room: " + RoomSender.ToString
-                MyForm3.Label1.Text = "Button " + ButtonSender.ToString
+                MyLearnButton.Text = "Sector: " + SectorSender.ToString + ",Room: " + RoomSender.ToString
+                MyLearnButton.Label1.Text = "Button " + ButtonSender.ToString
             End If
-            MyForm3.ComboBox1.Items.Clear()
-            MyForm3.ComboBox1.Text = ""
+            MyLearnButton.ComboBox1.Items.Clear()
+            MyLearnButton.ComboBox1.Text = ""
             If GetButton(SectorSender, RoomSender, ButtonSender).BackColor = Color.Silver Then
                 If (MyLang = 1) Then
-                    MyForm3.ComboBox1.Items.Add("Добави бутон")
-                    MyForm3.ComboBox1.Text = "Добави бутон"
+                    MyLearnButton.ComboBox1.Items.Add("Добави бутон")
+                    MyLearnButton.ComboBox1.Text = "Добави бутон"
                 Else
-                    MyForm3.ComboBox1.Items.Add("Add Button")
-                    MyForm3.ComboBox1.Text = "Add Button"
+                    MyLearnButton.ComboBox1.Items.Add("Add Button")
+                    MyLearnButton.ComboBox1.Text = "Add Button"
                 End If
 
                 If (ButtonSender = 6) Then LearnResetButton = True
             Else
                 If (MyLang = 1) Then
-                    MyForm3.ComboBox1.Items.Add("Изтрий")
-                    MyForm3.ComboBox1.Items.Add("Смени")
+                    MyLearnButton.ComboBox1.Items.Add("Изтрий")
+                    MyLearnButton.ComboBox1.Items.Add("Смени")
                 Else
-                    MyForm3.ComboBox1.Items.Add("Remove")
-                    MyForm3.ComboBox1.Items.Add("Replace")
+                    MyLearnButton.ComboBox1.Items.Add("Remove")
+                    MyLearnButton.ComboBox1.Items.Add("Replace")
                 End If
 
             End If
-            MyForm3.TextBox1.Text = ""
+            MyLearnButton.TextBox1.Text = ""
 
-            If (MyLang = 0) Then MyForm3.Button1.Text = "Write" Else MyForm3.Button1.Text = "Запиши"
-            MyForm3.Button1.Enabled = False
+            If (MyLang = 0) Then MyLearnButton.Button1.Text = "Write" Else MyLearnButton.Button1.Text = "Запиши"
+            MyLearnButton.Button1.Enabled = False
 
             If (SectorSender < 10) Then NS = "0" + SectorSender.ToString Else NS = SectorSender.ToString
             Try
                 Dim ButtDir = New DirectoryInfo(ButtonCodesDir + Path.DirectorySeparatorChar + NS + "_" + RoomSender.ToString)
                 Dim f = ButtDir.EnumerateFiles(ButtonSender.ToString + "_*", SearchOption.TopDirectoryOnly)
 
-                If (MyForm3.ShowDialog = DialogResult.OK) Then
+                If (MyLearnButton.ShowDialog = DialogResult.OK) Then
 
                     If f IsNot Nothing Then
                         If f.Count > 0 Then
@@ -1198,7 +1198,7 @@ Public Class Form1                          'Main Program Form Class
                     End If
                     ' add new code to exist room dir
 
-                    If (Not ((MyForm3.ComboBox1.SelectedItem = "Remove") Or (MyForm3.ComboBox1.SelectedItem = "Изтрий")) And (NewButtonCode <> "")) Then
+                    If (Not ((MyLearnButton.ComboBox1.SelectedItem = "Remove") Or (MyLearnButton.ComboBox1.SelectedItem = "Изтрий")) And (NewButtonCode <> "")) Then
                         File.WriteAllText(ButtonCodesDir + Path.DirectorySeparatorChar + NS + "_" + RoomSender.ToString + Path.DirectorySeparatorChar + ButtonSender.ToString + "_" + NewButtonCode, " ")
                         NewButtonCode = ""
                     End If
@@ -1226,45 +1226,45 @@ Public Class Form1                          'Main Program Form Class
         Do
             'Global value to keep system state 1- Need to setup system data
             SystemState = 1
-            Dim MyForm2 As New SysSettings
+            Dim MySysSettings As New SysSettings
             'Common time o walk
-            MyForm2.ComName = MyComName
-            MyForm2.WalkTime = MyWT
-            MyForm2.Password = MyPassword
-            MyForm2.Lang = MyLang
+            MySysSettings.ComName = MyComName
+            MySysSettings.WalkTime = MyWT
+            MySysSettings.Password = MyPassword
+            MySysSettings.Lang = MyLang
 
             If (GSMComName <> "") Then
-                MyForm2.GSMName = GSMComName
+                MySysSettings.GSMName = GSMComName
             Else
                 If (MyLang = 1) Then
-                    MyForm2.GSMName = "НЯМА"
+                    MySysSettings.GSMName = "НЯМА"
                 Else
-                    MyForm2.GSMName = "NONE"
+                    MySysSettings.GSMName = "NONE"
                 End If
             End If
-            MyForm2.GSMCALL = MyGSMCALL
+            MySysSettings.GSMCALL = MyGSMCALL
 
             If Tag = 0 Then
-                MyForm2.RadioButton1.Visible = True
-                MyForm2.RadioButton2.Visible = True
+                MySysSettings.RadioButton1.Visible = True
+                MySysSettings.RadioButton2.Visible = True
             Else
-                MyForm2.RadioButton1.Visible = False
-                MyForm2.RadioButton2.Visible = False
+                MySysSettings.RadioButton1.Visible = False
+                MySysSettings.RadioButton2.Visible = False
             End If
-            MyForm2.DecPoint = SecPointPosition
+            MySysSettings.DecPoint = SecPointPosition
 
-            If (MyForm2.ShowDialog = DialogResult.OK) Then
-                MyComName = MyForm2.ComName
-                GSMComName = MyForm2.GSMName
-                MyGSMCALL = MyForm2.GSMCALL
+            If (MySysSettings.ShowDialog = DialogResult.OK) Then
+                MyComName = MySysSettings.ComName
+                GSMComName = MySysSettings.GSMName
+                MyGSMCALL = MySysSettings.GSMCALL
 
-                MyWT = MyForm2.WalkTime
+                MyWT = MySysSettings.WalkTime
                 MyWalkTime = MyWT * (1000 / MyTimer.Interval) * 60 '60 Min convert to 1 sec -00,010
-                MyPassword = MyForm2.Password
-                MyGSMCALL = MyForm2.GSMCALL
-                SecPointPosition = MyForm2.DecPoint
+                MyPassword = MySysSettings.Password
+                MyGSMCALL = MySysSettings.GSMCALL
+                SecPointPosition = MySysSettings.DecPoint
 
-                If Tag = 0 Then MyLang = MyForm2.Lang
+                If Tag = 0 Then MyLang = MySysSettings.Lang
                 Try
                     Dim SetStr As String = ""
                     If MyGSMCALL = True Then SetStr = "1" Else SetStr = "0"
@@ -1584,9 +1584,9 @@ Public Class Form1                          'Main Program Form Class
 
     End Sub
     '=======================================================================================================================================
-    Private Sub PrepareText(ByVal PO As String, ByVal RC As UInt16) Handles MyCom.ReceiverMissed
-        If (RC > 0) Then
-            ToolStripTextBox1Text = "Receiver " + RC.ToString + " missed!"
+    Private Sub PrepareText(ByVal port As String, ByVal receiver As UInt16) Handles MyCom.ReceiverMissed
+        If (receiver > 0) Then
+            ToolStripTextBox1Text = "Receiver " + receiver.ToString + " missed!"
             If (GSMcom.MySerialPort.IsOpen = True) And (RcvProblemSent = False) Then
                 RcvProblemSent = True
                 GSMcom.PostWrite("SYS=" + ToolStripTextBox1Text)

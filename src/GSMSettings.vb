@@ -5,7 +5,7 @@ Public Class GSMSettings
     ''' Raised only for a sector from 0 to 9. The handler is expected to answer through the
     ''' properties, ending with TelString.
     ''' </summary>
-    Event GetTel(ByVal TelN As UInt16)
+    Event GetTel(ByVal Sector As UInt16)
 
     '*******Properties***************
     Private MyLang As UInt16 = 1

@@ -10,7 +10,7 @@ Public Class RS_485
     End Structure
 
     'Raised from the port's own thread.
-    Public Event NewDataReceived(ByVal sender As String, ByVal part As UInt16)
+    Public Event NewDataReceived(ByVal port As String, ByVal receiver As UInt16)
     Public Event NewRSSend(ByVal text As String)
     Public Event ReceiverMissed(ByVal port As String, ByVal receiver As UInt16)
     Public Event NewRcvAdded(ByVal receiver As UInt16)

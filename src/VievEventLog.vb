@@ -12,7 +12,7 @@ Public Class VievEventLog
         End Set
     End Property
 
-    Private Sub Form4_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub VievEventLog_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         Label2.ForeColor = Color.Blue
 
         If Form1.MyLang = 1 Then
@@ -49,7 +49,7 @@ Public Class VievEventLog
         ' Index 0 means all sectors; any other item must convert to a Short sector code.
         If ComboBox2.SelectedIndex = 0 Then MySec = 0 Else MySec = ComboBox2.SelectedItem
     End Sub
-    Private Sub DateTimePicker1_ValueChanged(sender As System.Object, e As System.EventArgs) Handles DateTimePicker1.CloseUp
+    Private Sub DateTimePicker1_CloseUp(sender As System.Object, e As System.EventArgs) Handles DateTimePicker1.CloseUp
         ' The label text tracks which date the next pick sets: the first pick sets the start date
         ' and the second sets the end date and reloads the list.
         If Label2.Text = "Start date" Or Label2.Text = "Начална дата" Then

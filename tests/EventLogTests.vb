@@ -4,7 +4,7 @@ Public Class EventLogTests
     'Picks the start and then the end date, as two picks in the date box do.
     Private Shared Sub Pick(ByVal v As VievEventLog, ByVal start As Date, ByVal finish As Date)
         Harness.OnUi(Sub()
-                         Dim picked As MethodInfo = GetType(VievEventLog).GetMethod("DateTimePicker1_ValueChanged", BindingFlags.NonPublic Or BindingFlags.Instance)
+                         Dim picked As MethodInfo = GetType(VievEventLog).GetMethod("DateTimePicker1_CloseUp", BindingFlags.NonPublic Or BindingFlags.Instance)
                          v.DateTimePicker1.Value = start
                          picked.Invoke(v, {v.DateTimePicker1, EventArgs.Empty})
                          v.DateTimePicker1.Value = finish

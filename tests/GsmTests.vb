@@ -36,7 +36,7 @@ Public Class GsmTests
             h.DevicesSay("ring 0888123456")
             h.DevicesSay("SMS 0888123456: alarm sector 1: 5,")
 
-            Harness.OnUi(Sub() h.Form.MyForm5.Dispose())
+            Harness.OnUi(Sub() h.Form.MyGSMSettings.Dispose())
             h.Form.MyCom.PortClose()
             h.Form.GSMcom.PortClose()
             StartAndOpenSector1(h, Sub(d)
@@ -51,7 +51,7 @@ Public Class GsmTests
     Public Sub SectorOutsideZeroToNineCannotBeSaved()
         Using h As New Harness()
             StartAndOpenSector1(h, Sub(g) Assert.True(g.SaveButton.Enabled))
-            Dim d As GSMSettings = h.Form.MyForm5
+            Dim d As GSMSettings = h.Form.MyGSMSettings
             For Each typed As String In {"10", "1a"}
                 Dim typedIn As IAsyncResult = Harness.Post(Sub() d.SectorTextBox.Text = typed)
                 Assert.Equal("Chose Sector from 1 to 9 or Sector 0 for the instaler", Harness.MessageText())
