@@ -98,7 +98,6 @@ Public Class Form1                          'Main Program Form Class
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         SecPointPosition = New Byte() {1, 1, 1, 1, 1, 1, 1, 1, 1}
 
-        Dim ComFILE As Boolean = False
 
         ListBox2.Visible = False
         '======================================================================================
@@ -116,7 +115,7 @@ Public Class Form1                          'Main Program Form Class
                     If (pos1 > 0) Then
                         pos1 = pos1 + Len("WalkTime=")
                         pos2 = InStr(pos1, MyFileData, ",", CompareMethod.Text)
-                        MyWT = CDec(Mid(MyFileData, pos1, pos2 - pos1))        'Get WT
+                        MyWT = Mid(MyFileData, pos1, pos2 - pos1)        'Get WT
                         MyWalkTime = MyWT * (1000 / MyTimer.Interval) * 60
                     End If
                     pos1 = InStr(1, MyFileData, "PassWord=", CompareMethod.Text)
@@ -147,12 +146,12 @@ Public Class Form1                          'Main Program Form Class
                     If (pos1 > 0) Then
                         pos1 = pos1 + Len("Lang=")
                         pos2 = InStr(pos1, MyFileData, ",", CompareMethod.Text)
-                        MyLang = CDec(Mid(MyFileData, pos1, pos2 - pos1))          'Get Lang
+                        MyLang = Mid(MyFileData, pos1, pos2 - pos1)          'Get Lang
                     End If
                     pos1 = InStr(1, MyFileData, "SPP=", CompareMethod.Text)
                     If (pos1 > 0) Then
                         pos1 = pos1 + Len("SPP=") - 1
-                        For i = 0 To 8
+                        For i = 0 To MaxSector - 1
                             If (MyFileData(pos1) <> ",") Then SecPointPosition(i) = Val(MyFileData(pos1 + i))
                         Next
                     End If
@@ -185,8 +184,8 @@ Public Class Form1                          'Main Program Form Class
             AddLog(" - System Started     ", 3, 0)
         End If
 
-        ReDim MyLCD(9) 'LCD buffer clear
-        ReDim TimeCouner(9)
+        ReDim MyLCD(MaxSector) 'LCD buffer clear
+        ReDim TimeCouner(MaxSector)
         '======================================================================================
         'Try to read Receivers Data
         Try
@@ -251,7 +250,6 @@ Public Class Form1                          'Main Program Form Class
                 MyComFlag = True
                 MyCom.NomberReceivers = MyNomberReceiver 'No receivers connected to port
                 MyCom.Group = 0
-                Dim rescan As Boolean = False
                 MyTimer.Start()
                 ComProblemSent = False
             Catch ex As Exception
@@ -465,7 +463,7 @@ Public Class Form1                          'Main Program Form Class
                         Dim MyDir = file.DirectoryName
                         Dim myMyVal As MyVal = IndexE(MyDir.Substring(MyDir.LastIndexOf(Path.DirectorySeparatorChar) + 1))
                         Try
-                            My.Computer.FileSystem.WriteAllText(file.FullName.ToString, Zone.ToString, False)
+                            My.Computer.FileSystem.WriteAllText(file.FullName, Zone.ToString, False)
                         Catch ex As Exception
                             MessageBox.Show(ex.ToString)
                         End Try
@@ -919,8 +917,7 @@ Public Class Form1                          'Main Program Form Class
                 MyCom.PostWrite(0, RcvRoom, "PY40")
                 If (MyAddRcv.ShowDialog = DialogResult.OK) Then
                     Try
-                        Dim MyRc As DirectoryInfo = s
-                        MyRc.Delete(True)
+                        s.Delete(True)
                         RcvGroup = MyAddRcv.MyGroup
                         Directory.CreateDirectory(ReceiversDir + Path.DirectorySeparatorChar + RcvRoom.ToString + "_" + RcvGroup.ToString)
                     Catch ex As Exception
@@ -978,7 +975,6 @@ Public Class Form1                          'Main Program Form Class
     '================================================================================================================================
     Private Sub AddRoomToolStripMenuItem_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AddRoomToolStripMenuItem.Click
         Dim AR As New AddRoom
-        Dim nombb As UInt16 = 0
 
         AR.TextBox2.Enabled = True
 
@@ -1077,7 +1073,6 @@ Public Class Form1                          'Main Program Form Class
         If (TEL_READ = True) Then
             If (MyGSMSettings.ShowDialog() = DialogResult.OK) Then
                 Dim i As UInt16 = MyGSMSettings.Sector
-                Dim SndTel As Boolean
                 If ((Tel(i).TelNumber <> MyGSMSettings.TelString) Or (Tel(i).Dial_E <> MyGSMSettings.DialE) Or (Tel(i).SMS_E <> MyGSMSettings.SMS_E) Or (Tel(i).SysSMS_E <> MyGSMSettings.SysSMS_E) Or (Tel(i).Rele_E <> MyGSMSettings.Rele_E)) Then
                     Tel(i).TelNumber = MyGSMSettings.TelString
                     Tel(i).Dial_E = MyGSMSettings.DialE
@@ -1086,7 +1081,6 @@ Public Class Form1                          'Main Program Form Class
                     Tel(i).Rele_E = MyGSMSettings.Rele_E
                     Dim X As String = String.Format("TLW{0}=" + Tel(i).TelNumber + ":{1}{2}{3}{4}", i, -Val(Tel(i).Dial_E), -Val(Tel(i).SMS_E), -Val(Tel(i).SysSMS_E), -Val(Tel(i).Rele_E))
                     If (GSMcom.MySerialPort.IsOpen = True) Then GSMcom.PostWrite(X)
-                    SndTel = MyGSMSettings.DialE
                 End If
             End If
         Else
@@ -1132,7 +1126,7 @@ Public Class Form1                          'Main Program Form Class
         While starting < myString.Length AndAlso (IsNumeric(myString(starting)))
             mychar = myString(starting)
             starting = starting + 1
-            idx.val2 = CULng(idx.val2 * 10 + (Asc(mychar) - Asc("0")))
+            idx.val2 = idx.val2 * 10 + (Asc(mychar) - Asc("0"))
         End While
 
         Return idx
@@ -1270,7 +1264,7 @@ Public Class Form1                          'Main Program Form Class
                     If MyGSMCALL = True Then SetStr = "1" Else SetStr = "0"
                     Dim N As String = "WalkTime=" + MyWT.ToString + ", PassWord=" + MyPassword + ", ComName=" + MyComName + ", Lang=" + MyLang.ToString + ", GSMName=" + GSMComName + ",GSMCALL=" + SetStr + ",SPP="
                     Dim I As UInt16
-                    For I = 0 To 8 Step 1
+                    For I = 0 To MaxSector - 1
                         N = N + Chr(SecPointPosition(I) + 48)
                     Next
                     N = N + "," + vbCrLf
@@ -1501,7 +1495,6 @@ Public Class Form1                          'Main Program Form Class
                     End With
                     '--------------------------------------------------------------------------
                     'Add current room button to the Form1
-                    ListBox1.Height = ListBox1.Height
                     Me.Controls.Add(MyRN)
                     '==========================================
                     'Add Hendler for new rooms
