@@ -3,7 +3,7 @@ Option Compare Text
 Public Class VievEventLog
     Dim t1, t2 As Date 'Start, End date
     Dim MyCode As Short = 1 'Event Status
-    Dim MySec As Short 'Event Status
+    Dim MySec As Short 'Event Sector
     Dim ReportString As String 'Report Parameters String
     Dim BolnicaPath As String 'Where to get the log?
     Public WriteOnly Property LogPath As String
