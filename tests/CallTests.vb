@@ -1,5 +1,5 @@
 Public Class CallTests
-    'Job 7: room 5 of sector 1 with bed 1 and its room-end button learned, the receivers in group 1.
+    'Room 5 of sector 1 with bed 1 and its room-end button learned, the receivers in group 1.
     <Fact>
     Public Sub CallCancelVisitAndDutyTime()
         Using h As New Harness()

@@ -34,7 +34,7 @@ Public Class CloseTests
         Return found.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
     End Function
 
-    'Job 1 and 11: the program as its user starts it (My.Application with Form1 as the main form,
+    'The program as its user starts it (My.Application with Form1 as the main form,
     'the data folder in the common application data), then closed: "System Stopped" is logged.
     <Fact>
     Public Sub StartedProgramLogsItsStopWhenClosed()

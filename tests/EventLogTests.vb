@@ -16,7 +16,7 @@ Public Class EventLogTests
         Return Harness.OnUi(Function() v.ListBox1.Items.Cast(Of String)().ToArray())
     End Function
 
-    'Job 10: the lines Form1.AddLog wrote, by sector, kind and dates; printed to the PDF printer and previewed.
+    'The lines Form1.AddLog wrote, by sector, kind and dates; printed to the PDF printer and previewed.
     <Fact>
     Public Sub ViewEventsBySectorKindAndDateThenPrint()
         Using h As New Harness()

@@ -15,7 +15,7 @@ Public Class GsmTests
                                        End Sub)
     End Sub
 
-    'Job 9 and 7: a sector's number and flags are written to the dialer, read back on the next start,
+    'A sector's number and flags are written to the dialer, read back on the next start,
     'and a call from that sector rings and texts it.
     <Fact>
     Public Sub SavedEntryIsWrittenReadBackAndCalledOnAnAlarm()
@@ -46,7 +46,7 @@ Public Class GsmTests
         End Using
     End Sub
 
-    'Job 9: a sector past 9, or one that is no number, is refused and leaves Save disabled.
+    'A sector past 9, or one that is no number, is refused and leaves Save disabled.
     <Fact>
     Public Sub SectorOutsideZeroToNineCannotBeSaved()
         Using h As New Harness()
@@ -62,7 +62,7 @@ Public Class GsmTests
         End Using
     End Sub
 
-    'Job 9: GSM Settings waits for the entries.
+    'GSM Settings waits for the entries.
     <Fact>
     Public Sub GsmSettingsWaitsUntilTheEntriesAreRead()
         Using h As New Harness()
@@ -75,7 +75,7 @@ Public Class GsmTests
         End Using
     End Sub
 
-    'Job 9: the GSM box shows the SIM's state and a line that has gone away.
+    'The GSM box shows the SIM's state and a line that has gone away.
     <Fact>
     Public Sub GsmBoxShowsSimAndLineProblems()
         Using h As New Harness()

@@ -3,7 +3,7 @@ Public Class ReceiverTests
         Return Directory.GetDirectories(Path.Combine(h.Data, "Receivers")).Select(Function(d) Path.GetFileName(d)).OrderBy(Function(d) d).ToArray()
     End Function
 
-    'Job 8: Edit Receiver's Groups, then Reset Receiver's Addresses.
+    'Edit Receiver's Groups, then Reset Receiver's Addresses.
     <Fact>
     Public Sub EditGroupsThenResetAddresses()
         Using h As New Harness()
@@ -17,7 +17,7 @@ Public Class ReceiverTests
         End Using
     End Sub
 
-    'Job 8: a receiver whose dialog is closed stays in group 0, and the next one is still set.
+    'A receiver whose dialog is closed stays in group 0, and the next one is still set.
     <Fact>
     Public Sub ReceiverLeftInGroupZeroDoesNotStopTheNext()
         Using h As New Harness()
@@ -36,7 +36,7 @@ Public Class ReceiverTests
         End Using
     End Sub
 
-    'Job 8: a new receiver is taken in only while logged in.
+    'A new receiver is taken in only while logged in.
     <Fact>
     Public Sub NewReceiverJoinsWhileLoggedIn()
         Using h As New Harness()
@@ -52,7 +52,7 @@ Public Class ReceiverTests
         End Using
     End Sub
 
-    'Job 8 and 9: a receiver that stops answering is reported once to the dialer's system SMS numbers.
+    'A receiver that stops answering is reported once to the dialer's system SMS numbers.
     <Fact>
     Public Sub MissedReceiverThenConnectedAgain()
         Using h As New Harness()
@@ -68,7 +68,7 @@ Public Class ReceiverTests
         End Using
     End Sub
 
-    'Job 8: the RS-485 line going away is logged and reported, and System Settings opens.
+    'The RS-485 line going away is logged and reported, and System Settings opens.
     <Fact>
     Public Sub FailedPortOpensSystemSettings()
         Using h As New Harness()

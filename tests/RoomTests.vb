@@ -3,7 +3,6 @@ Public Class RoomTests
         Return Harness.OnUi(Function() {h.Form.VievToolStripMenuItem.Enabled, h.Form.EditButtonToolStripMenuItem.Enabled, h.Form.SystemSetingsToolStripMenuItem.Enabled, h.Form.GSMSettingsToolStripMenuItem.Enabled})
     End Function
 
-    'Job 2
     <Fact>
     Public Sub OnlyThePasswordUnlocksAndLogoutLocks()
         Using h As New Harness()
@@ -28,7 +27,7 @@ Public Class RoomTests
                                    End Sub)
     End Sub
 
-    'Job 4 and 5: a room folder and a control with six silver buttons; an existing room is refused; Remove takes both away.
+    'A room folder and a control with six silver buttons; an existing room is refused; Remove takes both away.
     <Fact>
     Public Sub AddRoomThenRefuseItAgainThenRemoveIt()
         Using h As New Harness()
@@ -69,7 +68,6 @@ Public Class RoomTests
         Harness.WaitFor(Function() clicked.IsCompleted, "the button to be written")
     End Sub
 
-    'Job 6
     <Fact>
     Public Sub LearnReplaceAndRemoveABedButton()
         Using h As New Harness()

@@ -1,5 +1,5 @@
 Public Class StartTests
-    'Job 1 and 3: a first start creates the settings file and opens System Settings; what is entered is
+    'A first start creates the settings file and opens System Settings; what is entered is
     'saved, the ports open, the dialer's ten entries are read and "System Started" is logged; the next
     'start takes the saved settings.
     <Fact>
